@@ -9,7 +9,7 @@ Public Class Form1
 
     Dim udpClient As UdpClient = Nothing
     Private Const DEFAULT_OPTION_DATA1 As String = "NCNNNNNEA2"
-    Private Const DEFAULT_OPTION_DATA2 As String = "EECNY"
+    Private Const DEFAULT_OPTION_DATA2 As String = "JENNN"
 
     ' 各WindowsメッセージのDecimal値
     '------------------------------------------------------------------------------------------------>>
