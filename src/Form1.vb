@@ -595,6 +595,17 @@ Public Class Form1
         End If
 
     End Sub
+    ' UTC/JST選択のイベントハンドラ
+    Private Sub ComboUTCJST_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ComboUTCJST.SelectedIndexChanged
+
+        Dim number As Integer = OptionData1.Length
+        Dim start As String = OptionData1.Substring(0, 9)
+        Dim AC As String = OptionData1.Substring(10, number - 10)
+
+        UtJs = ComboUTCJST.SelectedIndex
+        OptionData1 = start + UtJs.ToString() + AC
+
+    End Sub
     ' JJYXYZ= チェックボタンのイベントハンドラ
     Private Sub CheckBox11_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBox11.CheckedChanged
 
