@@ -171,7 +171,7 @@ Public Class Form1
 
         If OptionData1.Length >= 5 Then '# 5番目の文字 (C? C:CQ/ 9:No)
             Select Case OptionData1(4)
-                Case "C" '-- CQ
+                Case "C", "O", "P", "Q", "R" '-- CQ
                     CheckBox7.Checked = True
                 Case Else
                     CheckBox7.Checked = False
@@ -180,7 +180,7 @@ Public Class Form1
 
         If OptionData1.Length >= 6 Then
             Select Case OptionData1(5)   '#1文字目選択
-                Case "1"
+                Case "1", "O", "P", "S", "T"
                     CheckBox8.Checked = True
                 Case Else
                     CheckBox8.Checked = False
@@ -189,7 +189,7 @@ Public Class Form1
 
         If OptionData1.Length >= 7 Then
             Select Case OptionData1(6)   '#2文字目選択
-                Case "2"
+                Case "2", "O", "Q", "S", "U"
                     CheckBox9.Checked = True
                 Case Else
                     CheckBox9.Checked = False
@@ -1619,15 +1619,6 @@ Public Class Form1
         Try
             Dim udpPort As Integer
             Dim udpPortStr As String
-
-            If OptionData1.Length >= 10 AndAlso TextBox1.Text.Length >= 1 Then
-                Dim base As String = OptionData1.Substring(0, 6)
-                Dim extension As String = OptionData1.Substring(7)
-                If extension.Length >= 3 Then
-                    extension = extension.Substring(0, 3)
-                End If
-                OptionData1 = base & TextBox1.Text.Substring(0, 1) & extension
-            End If
 
             ' ポート番号が有効かチェック
             ' ポート番号の処理
