@@ -1,10 +1,3 @@
-Imports System.IO
-Imports System.Net.Sockets
-Imports System.Reflection
-Imports System.Text
-Imports Microsoft.Win32
-Imports Xunit
-
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ' Form1を起動時と同じく New Form1 で開き、コントロール・タイマー・UDPで操作する。
