@@ -60,6 +60,7 @@ Public Class Form1
     Dim UDPSet As Boolean
     Dim ShowCount As Integer = 0
     Dim ssUDP As String
+    Dim udpQueue As New System.Collections.Concurrent.ConcurrentQueue(Of String) ' 受信スレッドから渡す受信データー
     Dim Portset As Boolean = False
     Dim Keyss As String
     Dim Keysl As String
@@ -318,7 +319,7 @@ Public Class Form1
             End Try
 
             ' 受信したデータを処理
-            ssUDP = $"[{remoteEndPoint.Address}:{remoteEndPoint.Port}] > {message}"
+            udpQueue.Enqueue($"[{remoteEndPoint.Address}:{remoteEndPoint.Port}] > {message}")
 
             ' 次の受信を開始
             Try
@@ -1107,6 +1108,7 @@ Public Class Form1
             Case 3
 
 
+                If ssUDP = String.Empty Then udpQueue.TryDequeue(ssUDP)
                 ToStr = ssUDP
                 If ToStr <> String.Empty Then
                     ' ハムログから(CQ)ボタンの取り込み
@@ -1165,6 +1167,7 @@ Public Class Form1
                     If KP >= Lenf - 10 Then
                         MessageBox.Show("読み取ったデーターが異常です")
                         ssUDP = String.Empty
+                        Timer1.Enabled = True
                         Exit Sub
                     End If
 
@@ -1579,6 +1582,7 @@ Public Class Form1
                     Catch ex As Exception When TypeOf ex Is ArgumentOutOfRangeException OrElse TypeOf ex Is FormatException OrElse TypeOf ex Is OverflowException
                         MessageBox.Show("読み取ったデーターが異常です")
                         ssUDP = String.Empty
+                        Timer1.Enabled = True
                         Exit Sub
                     End Try
 

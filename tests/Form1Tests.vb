@@ -118,6 +118,12 @@ Public Class Form1Tests
         Assert.Equal({"TThwin WM_COPYDATA 16:", "TThwin WM_COPYDATA 65537:JA1ABC"}, Recorded())
         Assert.True(form.Button3.Enabled)
         Assert.Empty(messages)
+        ' 送信待ちの間に届いた次のQSOは、送信後に表示される
+        SendUdp(DxQso)
+        Pump(1.5)
+        Assert.Equal("JA1ABC", form.TextCall.Text)
+        form.Button3.PerformClick()
+        WaitFor(Function() form.TextCall.Text = "DL1ABC")
     End Sub
 
     <Fact>
@@ -127,10 +133,14 @@ Public Class Form1Tests
         SendUdp("<QSO_DATE_OFF:8>20261215 <TIME_OFF:6>123456 <EOR>")
         Pump(1.5)
         Assert.Equal("", form.TextDate.Text)
-        SendUdp("<CALL:X>JA1ABC <TIME_OFF:6>123456 <EOR>")
+        SendUdp("<CALL:2>AB")
         WaitFor(Function() messages.Count > 0)
-        Assert.Equal({"読み取ったデーターが異常です"}, messages)
+        SendUdp("<CALL:X>JA1ABC <TIME_OFF:6>123456 <EOR>")
+        WaitFor(Function() messages.Count > 1)
+        Assert.Equal({"読み取ったデーターが異常です", "読み取ったデーターが異常です"}, messages)
         Assert.Empty(Recorded())
+        ' 異常なデーターの後も受信を続ける
+        Receive(JaQso)
     End Sub
 
     ' ---- 送信 (Data to Hamlog / Auto, stage 4) ----
