@@ -822,7 +822,7 @@ Public Class Form1
         End If
         '----------------------------------------------------------
         If CheckBox11.Checked Then
-            Select Case TextCall.Text.Substring(0, 2)
+            Select Case Mid(TextCall.Text, 1, 2)
                 Case "8N", "8J", "8K"
                     If TextBox1.Text <> "" Then
                         KKI = KKI.Substring(0, 1) & TextBox1.Text.Substring(0, 1)
@@ -1588,7 +1588,10 @@ Public Class Form1
 
                 End If
             Case 4
+                ' 送信中はタイマーを止め、メッセージを重ねない
+                Timer1.Enabled = False
                 SendtoHamlog()
+                Timer1.Enabled = True
 
         End Select
 

@@ -187,6 +187,12 @@ Public Class Form1Tests
         Receive(JaQso)
         WaitFor(Function() form.TextCall.Text = "")
         Assert.DoesNotContain(Recorded(), Function(l) l.StartsWith("TThwin WM_COPYDATA 10:"))
+        ' 1文字のコールでも送れる
+        File.Delete(logPath)
+        form.CheckBox10.Checked = False
+        form.TextCall.Text = "8"
+        form.Button3.PerformClick()
+        Assert.Contains("TThwin WM_COPYDATA 524306:", Recorded())
     End Sub
 
     <Fact>
@@ -197,6 +203,20 @@ Public Class Form1Tests
         form.Button3.PerformClick()
         Assert.Equal({"ハムログが開いていません。"}, messages)
         Assert.Equal("JA1ABC", form.TextCall.Text)
+    End Sub
+
+    ' Autoで送る時にHamlogが閉じている: メッセージを閉じた後にまた送る
+    <Fact>
+    Public Sub Send_ByAutoWithHamlogClosed_SaysSoAndRetries()
+        Start("NCNNNNNEA0")
+        Receive(JaQso)
+        OpenWindows("")
+        WaitFor(Function() messages.Count > 0)
+        Assert.Equal({"ハムログが開いていません。"}, messages)
+        Assert.Equal("JA1ABC", form.TextCall.Text)
+        OpenWindows("TThwin")
+        WaitFor(Function() form.TextCall.Text = "")
+        Assert.Contains("TThwin WM_COPYDATA 524306:", Recorded())
     End Sub
 
     ' ---- hQSL ----
