@@ -738,24 +738,21 @@ Public Class Form1
     End Sub
     Private Sub UTCtoJST()
         Dim dt As DateTime = TimeZoneInfo.ConvertTimeFromUtc(New DateTime(ssUYear, ssUMonth, ssUDate, ssUHour, ssUMin, ssUSec), TimeZoneInfo.Local)
-        Dim dt2 As String
-        Dim dt20 As String
-        Dim dt21 As String
-        Dim TimeStr As String
+        Dim year As String
+        Dim month As String
+        Dim day As String
         Dim hour As String
         Dim min As String
 
-        dt2 = dt.ToString("yyyy")
-        dt20 = dt.ToString("MM")
-        dt21 = dt.ToString("dd")
-        ssJSTDate = dt2.Substring(2, 2) + "/" + dt20 + "/" + dt21
+        year = dt.ToString("yyyy")
+        month = dt.ToString("MM")
+        day = dt.ToString("dd")
+        ssJSTDate = year.Substring(2, 2) + "/" + month + "/" + day
         TextDate.Text = ssJSTDate
 
         ' ToStringメソッドの引数に、時・分を指定
-        TimeStr = dt.ToString("HH")
-        hour = TimeStr
-        TimeStr = dt.ToString("mm")
-        min = TimeStr
+        hour = dt.ToString("HH")
+        min = dt.ToString("mm")
         ssJSTTime = hour + ":" + min + "J"
         TextTime.Text = ssJSTTime
 
