@@ -1007,15 +1007,15 @@ Public Class Form1
             End If
 
             ' [HAMLOG]メニューのハンドルを取得
-            Dim YourMenuItem As IntPtr = GetSubMenu(hMenu, 4)
-            If YourMenuItem = IntPtr.Zero Then
+            Dim hHamlogMenu As IntPtr = GetSubMenu(hMenu, 4)
+            If hHamlogMenu = IntPtr.Zero Then
                 MessageBox.Show("[HAMLOG]メニューが見つかりませんでした。")
                 Return
             End If
 
             ' 子メニュー項目のハンドルを取得
-            Dim SubmenuItemID As UInteger = GetMenuItemID(YourMenuItem, 0)
-            If SubmenuItemID = &HFFFFFFFFUI Then ' UInt32.MaxValue に相当
+            Dim SubmenuItemID As UInteger = GetMenuItemID(hHamlogMenu, 0)
+            If SubmenuItemID = UInteger.MaxValue Then
                 Console.WriteLine("子メニュー項目が見つかりませんでした。")
                 Return
             End If
